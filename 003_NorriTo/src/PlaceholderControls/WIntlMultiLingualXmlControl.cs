@@ -72,6 +72,12 @@ namespace NorriTo.PlaceholderControls
 			}
 		}
 
+		protected override void OnDataBinding(EventArgs e)
+		{
+			base.OnDataBinding(e);
+			PopulateInitialValues();
+		}
+
 		/// <summary>
 		/// Event fired when the control is created on the page. In InitializeComponent the event was created.
 		/// </summary>
