@@ -12,6 +12,7 @@
 </script>
 <html>
 <head>
+	<meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
 	<title>NorriTo example</title>
 	<style type="text/css">
 		.selectedTopChannel { font-weight: bold; }
