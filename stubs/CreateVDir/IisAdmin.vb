@@ -26,7 +26,7 @@ Public Class IisEntry
         m_strKey = strKey.Replace("\"c, "/"c).Trim("/"c)
     End Sub
 
-    Public ReadOnly Property Folder() As String
+    Friend ReadOnly Property Folder() As String
         Get
             Return IO.Path.Combine(Environment.GetEnvironmentVariable("IIS_METABASE"), m_strKey)
         End Get

@@ -27,11 +27,12 @@ int CreateProcessA(int app, const char *cmdline, int pa, int ta, int inherit, in
     return 1;
 }
 
-/* WAIT_TIMEOUT (258) while the process runs, WAIT_OBJECT_0 (0) once it has ended. */
+/* WAIT_TIMEOUT (258) while the process runs, WAIT_OBJECT_0 (0) once it has ended; the caller polls
+ * with a timeout of 0. */
 int WaitForSingleObject(int handle, int milliseconds)
 {
     int status;
-    return waitpid(handle, &status, milliseconds ? 0 : WNOHANG) == 0 ? 258 : 0;
+    return waitpid(handle, &status, WNOHANG) == 0 ? 258 : 0;
 }
 
 int CloseHandle(int handle)
