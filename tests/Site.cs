@@ -16,12 +16,15 @@ static class Site
 			return client.DownloadString(Root + path);
 	}
 
-	/// <summary>Posts the page's form back as a browser does: its hidden fields, and these.</summary>
+	/// <summary>Posts the page's form back as a browser does: its hidden fields, its text areas as shown, and these.</summary>
 	public static string PostBack(string path, string page, NameValueCollection fields, string language = null)
 	{
 		var form = new NameValueCollection();
 		foreach (Match hidden in Regex.Matches(page, "<input type=\"hidden\" name=\"([^\"]+)\" id=\"[^\"]+\" value=\"([^\"]*)\""))
 			form[hidden.Groups[1].Value] = WebUtility.HtmlDecode(hidden.Groups[2].Value);
+		// A browser drops the one line break that follows <textarea>.
+		foreach (Match box in Regex.Matches(page, "<textarea [^>]*name=\"([^\"]+)\"[^>]*>\r?\n?([^<]*)</textarea>"))
+			form[box.Groups[1].Value] = WebUtility.HtmlDecode(box.Groups[2].Value);
 		foreach (string name in fields)
 			form[name] = fields[name];
 		using (var client = Client(language))

@@ -97,10 +97,11 @@ public class ExampleTests
 		string path = "/NorriTo/Default.aspx?posting=/Channels/Products/Hardware/default&mode=authoring";
 		string page = Site.Get(path);
 		var boxes = Regex.Matches(page, "<textarea [^>]*name=\"(XmlContent[^\"]*)\"").Cast<Match>().Select(box => box.Groups[1].Value).ToArray();
-		Site.PostBack(path, page, new NameValueCollection { { boxes[0], "New hardware" }, { boxes[1], "新しい" }, { boxes[2], "Neue Produkte" }, { boxes[3], "חדש" }, { "Save", "Save" } });
+		page = Site.PostBack(path, page, new NameValueCollection { { boxes[0], "A <b>new</b> line" }, { boxes[1], "新しい" }, { boxes[2], "Neue Produkte" }, { boxes[3], "חדש" }, { "Save", "Save" } });
 
-		Assert.Equal("<div class=\"xmlContent\">新しい</div>", Presentation(Get("/Channels/Products/Hardware/default", "ja")));
-		Assert.Contains("&lt;sample&gt;&lt;EN&gt;New hardware&lt;/EN&gt;&lt;JA&gt;新しい&lt;/JA&gt;&lt;DE&gt;Neue Produkte&lt;/DE&gt;&lt;HE&gt;חדש&lt;/HE&gt;&lt;/sample&gt;</textarea>", Get("/Channels/Products/Hardware/default", "ja"));
+		Assert.Contains("<span>English:</span>", page);
+		Assert.Equal("<div class=\"xmlContent\">A new line</div>", Presentation(Get("/Channels/Products/Hardware/default", "en")));
+		Assert.Contains("&lt;sample&gt;&lt;EN&gt;A &lt;b&gt;new&lt;/b&gt; line&lt;/EN&gt;&lt;JA&gt;新しい&lt;/JA&gt;&lt;DE&gt;Neue Produkte&lt;/DE&gt;&lt;HE&gt;חדש&lt;/HE&gt;&lt;/sample&gt;</textarea>", Get("/Channels/Products/Hardware/default", "ja"));
 	}
 
 	[Fact]

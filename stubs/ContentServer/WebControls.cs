@@ -31,6 +31,13 @@ namespace Microsoft.ContentManagement.WebControls
 
 		protected virtual void OnPopulatingDefaultContent(PlaceholderControlCancelEventArgs e) { }
 
+		/// <summary>The mode container is in place before view state loads, as it was when it was saved.</summary>
+		protected override void OnInit(EventArgs e)
+		{
+			base.OnInit(e);
+			EnsureChildControls();
+		}
+
 		protected override void CreateChildControls()
 		{
 			var container = new BaseModeContainer();
