@@ -52,7 +52,6 @@ namespace Microsoft.ContentManagement.WebControls
 		protected override void OnLoad(EventArgs e)
 		{
 			base.OnLoad(e);
-			EnsureChildControls();
 			if (!Authoring)
 				LoadPlaceholderContentForPresentation(new PlaceholderControlEventArgs());
 			else if (Page.IsPostBack)
