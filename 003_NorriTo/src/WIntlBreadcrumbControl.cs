@@ -253,10 +253,9 @@ namespace NorriTo
 			if (chStartChannel == null)
 				chStartChannel = cms.RootChannel;
 			
-			// Reference equality on Channel objects ends the recursion; if the walk never meets
-			// chStartChannel, chChannel.Parent eventually becomes null and the next call fails on
-			// it.
-			if (chChannel == chStartChannel)
+			// The recursion ends at chStartChannel, matched by Guid, or at the root when the walk
+			// never meets it.
+			if (chChannel.Guid == chStartChannel.Guid || chChannel.Parent == null)
 			{
 				arBreadcrumbArray.Add(chChannel);
 				return arBreadcrumbArray;

@@ -258,8 +258,8 @@ namespace NorriTo
 			if(CurrentStartChannel.Channels != null && CurrentStartChannel.Channels.Count > 0)
 			{
 				CreateTree(CurrentStartChannel, tnParent);
-				CreatePostings(CurrentStartChannel, tnParent);
 			}
+			CreatePostings(CurrentStartChannel, tnParent);
 
 			// Remove the root node and add the remaining tree to the tree view
 			tnParent.Expandable = ExpandableValue.CheckOnce;
@@ -319,7 +319,7 @@ namespace NorriTo
 					// is the current channel equal to the child channel. 
 					// If not, try to find if the channel is in the Current Channel Parents tree, expand this node
 
-					if(CmsHttpContext.Current.Channel == childChannel)
+					if(CmsHttpContext.Current.Channel.Guid == childChannel.Guid)
 					{
 						tnItem.Expanded = true;
 					}
@@ -334,7 +334,7 @@ namespace NorriTo
 						while(cnParent != CurrentStartChannel && cnParent != null)
 						{
 							// Found equivelant channel, break out, this channel needs to be expanded in the Tree
-							if(cnParent == childChannel)
+							if(cnParent.Guid == childChannel.Guid)
 							{
 								found = true;
 								break;
@@ -405,8 +405,7 @@ namespace NorriTo
 		
 
 		/// <summary>
-		/// Depth first; the break stops only the current level, so a later match in an outer loop
-		/// can overwrite an earlier deeper one.
+		/// Depth first; the first match found is kept.
 		/// </summary>
 		private void FindStartChannel(ChannelCollection colRootChannels)
 		{
@@ -422,6 +421,8 @@ namespace NorriTo
 					else if(cCurrent.Channels.Count > 0)
 					{
 						FindStartChannel(cCurrent.Channels);
+						if(CurrentStartChannel != null)
+							break;
 					}
 				}
 			}

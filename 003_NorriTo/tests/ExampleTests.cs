@@ -75,8 +75,8 @@ public class ExampleTests
 	public void XmlPlaceholderPresentsTheReadersLanguageThroughTheStylesheet()
 	{
 		Assert.Equal("<div class=\"xmlContent\">Der Editor</div>", Presentation(Get("/Channels/Products/Software/Editor", "de-CH")));
-		Assert.Equal("", Presentation(Get("/Channels/Products/Software/Editor", "he")));
-		Assert.Equal("", Presentation(Get("/Channels/Products/Software/Editor", null)));
+		Assert.Equal("<div class=\"xmlContent\">The editor</div>", Presentation(Get("/Channels/Products/Software/Editor", "he")));
+		Assert.Equal("<div class=\"xmlContent\">The editor</div>", Presentation(Get("/Channels/Products/Software/Editor", null)));
 	}
 
 	[Fact]
@@ -97,11 +97,13 @@ public class ExampleTests
 		string path = "/NorriTo/Default.aspx?posting=/Channels/Products/Hardware/default&mode=authoring";
 		string page = Site.Get(path);
 		var boxes = Regex.Matches(page, "<textarea [^>]*name=\"(XmlContent[^\"]*)\"").Cast<Match>().Select(box => box.Groups[1].Value).ToArray();
-		page = Site.PostBack(path, page, new NameValueCollection { { boxes[0], "A <b>new</b> line" }, { boxes[1], "新しい" }, { boxes[2], "Neue Produkte" }, { boxes[3], "חדש" }, { "Save", "Save" } });
+		page = Site.PostBack(path, page, new NameValueCollection { { boxes[0], "A <b>new</b> line" }, { boxes[1], "新しい" }, { boxes[2], "Neu & besser" }, { boxes[3], "חדש" }, { "Save", "Save" } });
 
 		Assert.Contains("<span>English:</span>", page);
 		Assert.Equal("<div class=\"xmlContent\">A new line</div>", Presentation(Get("/Channels/Products/Hardware/default", "en")));
-		Assert.Contains("&lt;sample&gt;&lt;EN&gt;A &lt;b&gt;new&lt;/b&gt; line&lt;/EN&gt;&lt;JA&gt;新しい&lt;/JA&gt;&lt;DE&gt;Neue Produkte&lt;/DE&gt;&lt;HE&gt;חדש&lt;/HE&gt;&lt;/sample&gt;</textarea>", Get("/Channels/Products/Hardware/default", "ja"));
+		Assert.Equal("<div class=\"xmlContent\">Neu &amp; besser</div>", Presentation(Get("/Channels/Products/Hardware/default", "de")));
+		Assert.Equal(new[] { "A <b>new</b> line", "新しい", "Neu &amp; besser", "חדש" }, Boxes(Site.Get(path)));
+		Assert.Contains("&lt;sample&gt;&lt;EN&gt;A &lt;b&gt;new&lt;/b&gt; line&lt;/EN&gt;&lt;JA&gt;新しい&lt;/JA&gt;&lt;DE&gt;Neu &amp;amp; besser&lt;/DE&gt;&lt;HE&gt;חדש&lt;/HE&gt;&lt;/sample&gt;</textarea>", Get("/Channels/Products/Hardware/default", "ja"));
 	}
 
 	[Fact]

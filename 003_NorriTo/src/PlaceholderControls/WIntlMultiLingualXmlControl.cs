@@ -35,9 +35,8 @@ namespace NorriTo.PlaceholderControls
 		/// </summary>
 		public XmlDataDocument CreateXmlDataDoc(string xmlString)
 		{
-			// On a parse failure the exception is swallowed and the field is returned as it
-			// stands: a new, empty document if the constructor succeeded, so callers never see the
-			// error.
+			// An empty placeholder gives an empty document; stored XML that fails to parse is an
+			// error, so that no caller shows it as blank content or saves over it.
 			try
 			{
 				this.xmlDataDoc = new XmlDataDocument();
@@ -51,6 +50,8 @@ namespace NorriTo.PlaceholderControls
 			catch(Exception exp)
 			{
 				string strMsg = exp.Message;
+				if(!String.IsNullOrEmpty(xmlString))
+					throw;
 			}
 			return this.xmlDataDoc;
 		}
@@ -337,17 +338,32 @@ namespace NorriTo.PlaceholderControls
 
 			if(!plhXmlContent.Equals(null))
 			{
-				// Box text is concatenated unescaped, so markup typed by an editor becomes child
-				// elements; a stray "<" or "&" makes the stored XML fail to load later. Example:
-				// "a<b" stored under EN cannot be parsed back.
+				// Markup typed by an editor becomes child elements; text that is not well-formed
+				// XML, such as "a<b" or "Fish & Chips", is stored escaped.
 				string strXmlString = "<sample>";
-				strXmlString = strXmlString + "<EN>" + this.tbxXmlContentEn.Text + "</EN>";
-				strXmlString = strXmlString + "<JA>" + this.tbxXmlContentJa.Text + "</JA>";
-				strXmlString = strXmlString + "<DE>" + this.tbxXmlContentDe.Text + "</DE>";
-				strXmlString = strXmlString + "<HE>" + this.tbxXmlContentHe.Text + "</HE>";
+				strXmlString = strXmlString + "<EN>" + XmlFragment(this.tbxXmlContentEn.Text) + "</EN>";
+				strXmlString = strXmlString + "<JA>" + XmlFragment(this.tbxXmlContentJa.Text) + "</JA>";
+				strXmlString = strXmlString + "<DE>" + XmlFragment(this.tbxXmlContentDe.Text) + "</DE>";
+				strXmlString = strXmlString + "<HE>" + XmlFragment(this.tbxXmlContentHe.Text) + "</HE>";
 				strXmlString = strXmlString + "</sample>";
 
 				plhXmlContent.XmlAsString = strXmlString;
+			}
+		}
+
+		/// <summary>
+		/// The box text as it is when it is well-formed XML content, else escaped as text.
+		/// </summary>
+		private string XmlFragment(string boxText)
+		{
+			try
+			{
+				new XmlDocument().LoadXml("<sample>" + boxText + "</sample>");
+				return boxText;
+			}
+			catch(XmlException)
+			{
+				return System.Security.SecurityElement.Escape(boxText);
 			}
 		}
 		
@@ -357,13 +373,16 @@ namespace NorriTo.PlaceholderControls
 			{
 				string sHTML = "";
 
-				// Overwritten on the next line, so English is not a fallback; with no
-				// Accept-Language header the indexing throws and the catch returns "".
+				// English is the fallback: with no Accept-Language header, and where no text is
+				// stored for the reader's language.
 				string sCultureToSearch = "EN";
-				string sCurUsrCult = HttpContext.Current.Request.UserLanguages[0];
-				// Keeps the first two letters upper-cased, e.g. "de-CH" gives "DE", matching the
-				// tag names written on save.
-				sCultureToSearch = sCurUsrCult.Substring(0,2).ToUpper();
+				if(HttpContext.Current.Request.UserLanguages != null)
+				{
+					string sCurUsrCult = HttpContext.Current.Request.UserLanguages[0];
+					// Keeps the first two letters upper-cased, e.g. "de-CH" gives "DE", matching the
+					// tag names written on save.
+					sCultureToSearch = sCurUsrCult.Substring(0,2).ToUpper();
+				}
 				
 				XmlDataDocument xdoc = new XmlDataDocument();
 				if(!this.XsltStylesheet.Equals(string.Empty))
@@ -372,10 +391,15 @@ namespace NorriTo.PlaceholderControls
 
 					//Get specific xml information on the fields during presentation NOT AUTHORING.
 					XmlNodeList nodeLocale = xmlDoc.GetElementsByTagName(sCultureToSearch);
+					if(nodeLocale.Count == 0)
+					{
+						sCultureToSearch = "EN";
+						nodeLocale = xmlDoc.GetElementsByTagName(sCultureToSearch);
+					}
 
-					// InnerText flattens any markup in that language's text, and the result is
-					// rewrapped in a single element named after the culture for the stylesheet.
-					sHTML = nodeLocale.Item(0).InnerText;
+					// That language's content, markup and escapes as stored, is rewrapped in a
+					// single element named after the culture for the stylesheet.
+					sHTML = nodeLocale.Item(0).InnerXml;
 					xdoc.LoadXml("<?xml version='1.0' ?>" + "<" + sCultureToSearch + ">" + sHTML + "</" + sCultureToSearch + ">");
 
 					// The stylesheet path is resolved relative to the application, so it must be a
@@ -406,7 +430,7 @@ namespace NorriTo.PlaceholderControls
 
 				XmlNodeList nodeLocale = xmlDoc.GetElementsByTagName(LocaleString);
 
-				sHTML = nodeLocale.Item(0).InnerText;
+				sHTML = nodeLocale.Item(0).InnerXml;
 				
 				return sHTML;
 			}
