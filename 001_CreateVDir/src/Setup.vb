@@ -85,6 +85,7 @@ Partial Public Class Setup
     <System.STAThread()> _
     Public Shared Sub Main()
         Application.Run(New Setup())
+        FileClose(1)
     End Sub
 
     Dim m_strROPPath As String
@@ -185,7 +186,7 @@ Partial Public Class Setup
         start.cb = Len(start)
 
         WriteIntoLogFile("Inside ExecCmd Procedure ")
-        WriteIntoLogFile("Executing==> " & "Inside ExecCmd Procedure " & vbCrLf)
+        WriteIntoLogFile("Executing==> " & cmdline & vbCrLf)
 
         intReturnValue = CreateProcessA(0, cmdline, 0, 0, 1, NORMAL_PRIORITY_CLASS, 0, 0, start, proc)
 
@@ -198,6 +199,7 @@ Partial Public Class Setup
         Loop Until intReturnValue <> 258
 
         intReturnValue = CloseHandle(proc.hProcess)
+        intReturnValue = CloseHandle(proc.hThread)
 
     End Sub
 
@@ -299,6 +301,7 @@ Partial Public Class Setup
         Success = RegOpenKeyEx(HKEY_LOCAL_MACHINE, strItemKey, 0, KEY_QUERY_VALUE, phkResult)
         If Success = 0 Then
 
+            RegCloseKey(phkResult)
             ReadReg = True
         Else
 

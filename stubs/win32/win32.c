@@ -1,8 +1,8 @@
 /* Stand-in for the Windows kernel32 and advapi32 functions that CreateVDir calls
- * (CreateProcessA, WaitForSingleObject, CloseHandle, RegOpenKeyExA). The build makes
+ * (CreateProcessA, WaitForSingleObject, CloseHandle, RegOpenKeyExA, RegCloseKey). The build makes
  * libkernel32.so and libadvapi32.so from this file, beside CreateVDir.exe.
- * A process handle is the child's pid. The registry is a folder a key under the folder
- * that the setting REGISTRY_ROOT names, HKEY_LOCAL_MACHINE being its folder HKLM. */
+ * A process handle, and its thread handle, is the child's pid. The registry is a folder a key
+ * under the folder that the setting REGISTRY_ROOT names, HKEY_LOCAL_MACHINE being its folder HKLM. */
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -22,8 +22,8 @@ int CreateProcessA(int app, const char *cmdline, int pa, int ta, int inherit, in
         execl("/bin/sh", "sh", "-c", cmdline, (char *)NULL);
         _exit(127);
     }
-    pi->hProcess = pi->dwProcessId = pid;
-    pi->hThread = pi->dwThreadId = 0;
+    pi->hProcess = pi->hThread = pi->dwProcessId = pid;
+    pi->dwThreadId = 0;
     return 1;
 }
 
@@ -56,5 +56,11 @@ int RegOpenKeyExA(unsigned int key, const char *subkey, int options, int sam, in
     if (stat(path, &st) != 0 || !S_ISDIR(st.st_mode))
         return 2; /* ERROR_FILE_NOT_FOUND */
     *result = 1;
+    return 0;
+}
+
+/* The key handle that RegOpenKeyExA gives holds nothing to release. */
+int RegCloseKey(int key)
+{
     return 0;
 }
