@@ -1,7 +1,7 @@
 /* Stand-in for the Windows kernel32 and advapi32 functions that CreateVDir calls
- * (CreateProcessA, WaitForSingleObject, CloseHandle, RegOpenKeyExA, RegCloseKey). The build makes
- * libkernel32.so and libadvapi32.so from this file, beside CreateVDir.exe.
- * A process handle, and its thread handle, is the child's pid. The registry is a folder a key
+ * (CreateProcessA, WaitForSingleObject, CloseHandle, RegOpenKeyExA, RegCloseKey).
+ * The build makes libkernel32.so and libadvapi32.so from this file, beside CreateVDir.exe.
+ * A process handle, and its thread handle, is the child's pid. A registry key is a folder
  * under the folder that the setting REGISTRY_ROOT names, HKEY_LOCAL_MACHINE being its folder HKLM. */
 #include <stdio.h>
 #include <stdlib.h>
