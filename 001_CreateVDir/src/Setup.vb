@@ -108,7 +108,7 @@ Partial Public Class Setup
         ExecCmd("msiexec -i """ & sMSIPath & """")
         ' Installer success is judged only by whether this registry key can be opened afterwards;
         ' the msiexec result itself is not read.
-        bSucceeded = ReadReg(HKEY_LOCAL_MACHINE, "SOFTWARE\NCompass\SampleData\WoodgroveInternational")
+        bSucceeded = ReadReg(HKEY_LOCAL_MACHINE, REG_SAMPLE_PATH)
 
         Dim oParent, oCMSAdmin As Object
         Dim oVDir As Object
@@ -216,7 +216,7 @@ Partial Public Class Setup
     Private Sub btnSubmit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSubmit.Click
 
         Dim m_objCMSAdmin, oImportOptions As Object
-        Dim objValue, objSuccess As Object
+        Dim objSuccess As Object
         Dim m_oInstallForm As InstallationSucceded
         ' Err is never cleared between steps, so each check below sees the first failure since
         ' this point.
@@ -248,8 +248,6 @@ Partial Public Class Setup
                     oImportOptions.IncludeCreatedBy = 1
                     objSuccess = m_objCMSAdmin.Import(m_strROPPath)
 
-                    objValue = objSuccess
-
                     ' Failures while setting options or importing are only written to the log, and
                     ' the form stays open.
                     If Err.Number = 0 Then
@@ -261,7 +259,7 @@ Partial Public Class Setup
 
                     Else
                         WriteIntoLogFile("Import Error - " & Err.Description)
-                        WriteIntoLogFile("Import Error at - " & objValue)
+                        WriteIntoLogFile("Import Error at - " & objSuccess)
 
                     End If
                 Else
@@ -299,7 +297,7 @@ Partial Public Class Setup
         Dim phkResult As Integer
 
         Success = RegOpenKeyEx(HKEY_LOCAL_MACHINE, strItemKey, 0, KEY_QUERY_VALUE, phkResult)
-        If Success = 0 Then
+        If Success = ERROR_SUCCESS Then
 
             RegCloseKey(phkResult)
             ReadReg = True
