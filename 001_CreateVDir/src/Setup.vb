@@ -10,15 +10,15 @@ Module Globals
 
     Declare Function WaitForSingleObject Lib "kernel32" (ByVal hHandle As Integer, ByVal dwMilliseconds As Integer) As Integer
     Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Integer) As Integer
-    Declare Function CreateProcessA Lib "kernel32" (ByVal lngpApplicationName As Integer, ByVal lngpCommandLine As String, ByVal lngpProcessAttributes As Integer, ByVal lngpThreadAttributes As Integer, ByVal bInheritHandles As Integer, ByVal dwCreationFlags As Integer, ByVal lngpEnvironment As Integer, ByVal lngpCurrentDirectory As Integer, ByRef lngpStartupInfo As STARTUPINFO, ByRef lngpProcessInformation As PROCESS_INFORMATION) As Integer
+    Declare Function CreateProcessA Lib "kernel32" (ByVal lpApplicationName As Integer, ByVal lpCommandLine As String, ByVal lpProcessAttributes As Integer, ByVal lpThreadAttributes As Integer, ByVal bInheritHandles As Integer, ByVal dwCreationFlags As Integer, ByVal lpEnvironment As Integer, ByVal lpCurrentDirectory As Integer, ByRef lpStartupInfo As STARTUPINFO, ByRef lpProcessInformation As PROCESS_INFORMATION) As Integer
 
-    Declare Function RegOpenKeyEx Lib "advapi32.dll" Alias "RegOpenKeyExA" (ByVal hKey As Integer, ByVal lngpSubKey As String, ByVal ulOptions As Integer, ByVal samDesired As Integer, ByRef phkResult As Integer) As Int32
+    Declare Function RegOpenKeyEx Lib "advapi32.dll" Alias "RegOpenKeyExA" (ByVal hKey As Integer, ByVal lpSubKey As String, ByVal ulOptions As Integer, ByVal samDesired As Integer, ByRef phkResult As Integer) As Int32
 
     Public Declare Function RegCloseKey Lib "advapi32.dll" (ByVal hKey As Int32) As Int32
 
-    Declare Function RegQueryValueEx Lib "advapi32" Alias "RegQueryValueExA" (ByVal hKey As Integer, ByVal lngpValueName As String, ByVal lngpReserved As Integer, ByRef lngpType As Integer, ByVal lngpData As String, ByRef lngpcbData As Integer) As Integer
+    Declare Function RegQueryValueEx Lib "advapi32" Alias "RegQueryValueExA" (ByVal hKey As Integer, ByVal lpValueName As String, ByVal lpReserved As Integer, ByRef lpType As Integer, ByVal lpData As String, ByRef lpcbData As Integer) As Integer
     Declare Function RegDeleteKeyA Lib "advapi32" (ByVal hKey As Integer, ByVal lpSubKey As String) As Integer
-    Declare Function RegSetValueEx Lib "advapi32" Alias "RegSetValueEx" (ByVal hkey As Int32, ByVal lpValueName As String, ByVal Reserved As Int32, ByVal dwType As Int32, ByVal lngpValue As String, ByVal cbData As Int32) As Int32
+    Declare Function RegSetValueEx Lib "advapi32" Alias "RegSetValueEx" (ByVal hkey As Int32, ByVal lpValueName As String, ByVal Reserved As Int32, ByVal dwType As Int32, ByVal lpValue As String, ByVal cbData As Int32) As Int32
 
     Public Structure PROCESS_INFORMATION
         Dim hProcess As Integer
@@ -29,9 +29,9 @@ Module Globals
 
     Public Structure STARTUPINFO
         Dim cb As Integer
-        Dim lngpReserved As String
-        Dim lngpDesktop As String
-        Dim lngpTitle As String
+        Dim lpReserved As String
+        Dim lpDesktop As String
+        Dim lpTitle As String
         Dim dwX As Integer
         Dim dwY As Integer
         Dim dwXSize As Integer
@@ -42,7 +42,7 @@ Module Globals
         Dim dwFlags As Integer
         Dim wShowWindow As Short
         Dim cbReserved2 As Short
-        Dim lngpReserved2 As Integer
+        Dim lpReserved2 As Integer
         Dim hStdInput As Integer
         Dim hStdOutput As Integer
         Dim hStdError As Integer
