@@ -299,7 +299,7 @@ namespace NorriTo
 				{
 					// A missing custom property returns null here, which selects the Name or
 					// DisplayName fallback below.
-					CustomProperty cpCustomProperty = (CustomProperty) breadStep.CustomProperties[CustomPropName];
+					CustomProperty cpCustomProperty = breadStep.CustomProperties[CustomPropName];
 
 					tableLink = new HtmlAnchor();
 					// Both branches prefer the translated custom property; ChannelName only
@@ -341,7 +341,7 @@ namespace NorriTo
 			// This step reads cms.Posting directly, so the page must be served in the context of a
 			// posting.
 			Posting post = cms.Posting;
-			CustomProperty cpCustomPropertyLocal = (CustomProperty) post.CustomProperties[CustomPropName];
+			CustomProperty cpCustomPropertyLocal = post.CustomProperties[CustomPropName];
 			if (cpCustomPropertyLocal != null)
 				tableCell.Text += HttpUtility.HtmlEncode(cpCustomPropertyLocal.Value);
 			else

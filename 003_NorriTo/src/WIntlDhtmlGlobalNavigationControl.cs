@@ -244,7 +244,7 @@ namespace NorriTo
 			// Item widths are estimated at 8 pixels per character of DisplayName even when a
 			// translated name is shown, e.g. a 10-character name gives an 80-pixel wide div.
 			int nChLength = objBaseChannel.DisplayName.Length;
-			CustomProperty cpCustomProperty = (CustomProperty) objBaseChannel.CustomProperties[CustomPropName];
+			CustomProperty cpCustomProperty = objBaseChannel.CustomProperties[CustomPropName];
 			if (cpCustomProperty != null)
 				BaseChannelName = HttpUtility.HtmlEncode(cpCustomProperty.Value);
 			else
@@ -277,7 +277,7 @@ namespace NorriTo
 				{
 					nChLength = objNavChannel.DisplayName.Length;
 
-					CustomProperty cpCustomPropertyLocal = (CustomProperty) objNavChannel.CustomProperties[CustomPropName];
+					CustomProperty cpCustomPropertyLocal = objNavChannel.CustomProperties[CustomPropName];
 					if (cpCustomPropertyLocal != null)
 						NavChannelName = HttpUtility.HtmlEncode(cpCustomPropertyLocal.Value);
 					else
@@ -322,7 +322,7 @@ namespace NorriTo
 			{
 				foreach (Channel objSubChannel in objStartChannel.Channels)
 				{
-					CustomProperty cpCustomPropertyLocal = (CustomProperty) objSubChannel.CustomProperties[CustomPropName];
+					CustomProperty cpCustomPropertyLocal = objSubChannel.CustomProperties[CustomPropName];
 					if (cpCustomPropertyLocal != null)
 					{
 						SubChannelName = HttpUtility.HtmlEncode(cpCustomPropertyLocal.Value);

@@ -328,7 +328,7 @@ namespace NorriTo
 						// Walks up from the current channel's parent until the start channel or
 						// the top; a match means childChannel is an ancestor of the current page
 						// and must be expanded.
-						Channel cnParent = ((CmsHttpContext.Current.Channel as Channel).Parent);										
+						Channel cnParent = CmsHttpContext.Current.Channel.Parent;										
 						bool found = false;
 
 						while(cnParent != CurrentStartChannel && cnParent != null)

@@ -282,8 +282,7 @@ namespace NorriTo.PlaceholderControls
 			XmlPlaceholder plhXmlContent = (XmlPlaceholder)this.BoundPlaceholder;
 
 			string xmlContent = plhXmlContent.XmlAsString;
-			XmlDataDocument xmlDoc = new XmlDataDocument();
-			xmlDoc = this.WIntlMultiLingualXmlControlHelper.CreateXmlDataDoc(xmlContent);
+			XmlDataDocument xmlDoc = this.WIntlMultiLingualXmlControlHelper.CreateXmlDataDoc(xmlContent);
 
 			// The reader's text depends on the browser language, not on anything stored per
 			// reader.
@@ -299,8 +298,7 @@ namespace NorriTo.PlaceholderControls
 			XmlPlaceholder plhXmlContent = (XmlPlaceholder)this.BoundPlaceholder;
 
 			string xmlContent = plhXmlContent.XmlAsString;
-			XmlDataDocument xmlDoc = new XmlDataDocument();
-			xmlDoc = this.WIntlMultiLingualXmlControlHelper.CreateXmlDataDoc(xmlContent);
+			XmlDataDocument xmlDoc = this.WIntlMultiLingualXmlControlHelper.CreateXmlDataDoc(xmlContent);
 
 			//Get specific xml information on the fields during Authoring NOT PRESENTATION.
 			this.tbxXmlContentEn.Text = Transform(xmlDoc, "EN");
