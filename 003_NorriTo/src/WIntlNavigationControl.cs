@@ -292,18 +292,18 @@ namespace NorriTo
 					TreeNode tnItem = new TreeNode();
 					// A per-language custom property overrides both Name and DisplayName, so
 					// NameOptions matters only when that property is missing.
-					CustomProperty strCustPropName = childChannel.CustomProperties[this.CustomPropName];
+					CustomProperty cpCustomProperty = childChannel.CustomProperties[this.CustomPropName];
 					if( this.NameOptions.ToString() == "Name")
 					{
-						if(strCustPropName != null)
-							tnItem.Text = HttpUtility.HtmlEncode(strCustPropName.Value);
+						if(cpCustomProperty != null)
+							tnItem.Text = HttpUtility.HtmlEncode(cpCustomProperty.Value);
 						else
 							tnItem.Text =  HttpUtility.HtmlEncode(childChannel.Name.Trim());
 					}
 					else
 					{
-						if(strCustPropName != null)
-							tnItem.Text = HttpUtility.HtmlEncode(strCustPropName.Value);
+						if(cpCustomProperty != null)
+							tnItem.Text = HttpUtility.HtmlEncode(cpCustomProperty.Value);
 						else
 							tnItem.Text = HttpUtility.HtmlEncode(childChannel.DisplayName.Trim());
 					}
@@ -375,18 +375,18 @@ namespace NorriTo
 					if(childPosting.Name.Trim().ToLower() != "default")
 					{
 						TreeNode tnItem = new TreeNode();
-						CustomProperty previewCssValue = childPosting.CustomProperties[this.CustomPropName];
+						CustomProperty cpCustomProperty = childPosting.CustomProperties[this.CustomPropName];
 						if( this.NameOptions.ToString() == "Name")
 						{
-							if(previewCssValue != null)
-								tnItem.Text = HttpUtility.HtmlEncode(previewCssValue.Value);
+							if(cpCustomProperty != null)
+								tnItem.Text = HttpUtility.HtmlEncode(cpCustomProperty.Value);
 							else
 								tnItem.Text =  HttpUtility.HtmlEncode(childPosting.Name.Trim());
 						}
 						else
 						{
-							if(previewCssValue != null)
-								tnItem.Text = HttpUtility.HtmlEncode(previewCssValue.Value);
+							if(cpCustomProperty != null)
+								tnItem.Text = HttpUtility.HtmlEncode(cpCustomProperty.Value);
 							else
 								tnItem.Text = HttpUtility.HtmlEncode(childPosting.DisplayName.Trim());
 						}
