@@ -58,8 +58,6 @@ namespace McmsHomeport
 
 			CmsHttpContext CmsContext = CmsHttpContext.Current;
 			
-			ChannelCollection subchannel = CmsContext.RootChannel.Channels;
-	
 			// The menu lists only the direct children of the root channel, one level deep.
 			CurrentStartChannel = CmsContext.RootChannel; //get initial channel
 			

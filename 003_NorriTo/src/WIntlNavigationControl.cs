@@ -218,9 +218,6 @@ namespace NorriTo
 			}
 			#endregion
 		
-			// Find Start Channel
-			ChannelCollection rootChannels = cmsContext.RootChannel.Channels;
-
 			// Find start channel to match up with provided start channel
 			if(this.StartChannel.ToLower() == cmsContext.RootChannel.Name.ToLower())
 				CurrentStartChannel = cmsContext.RootChannel;
